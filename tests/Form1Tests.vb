@@ -140,6 +140,9 @@ Public Class Form1Tests
     Public Sub FileButtonPicksAReport()
         Write("REP/A.RPT")
         Dim chosen As String = Path.GetFullPath("REP/A.RPT")
+        ' Mono's file dialog opens in the folder it last closed in, and fails on a typed path where that
+        ' folder is gone: it is left in the temporary folder, which stays, not in this test's own.
+        Environment.CurrentDirectory = Path.GetTempPath()
         Click("cmdFile",
               Sub(f)
                   f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = chosen
