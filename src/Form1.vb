@@ -79,7 +79,7 @@ Public Class Form1
     ''' </summary>
     Private Function AggiornaRpt(ByVal strFile As String, ByVal strOdbc As String, ByVal strUser As String, ByVal strPwd As String) As Boolean
         Dim bSalvato As Boolean = False
-        Dim rpt As ReportDocument
+        Dim rpt As ReportDocument = Nothing
         Dim strConn As String
 
         Try
@@ -141,6 +141,12 @@ Public Class Form1
             End If
             MessageBox.Show(strErr, "Messaggio da BusRptReplaceODBC", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
+        Finally
+            ' Se il report non è stato salvato, chiudo e libero comunque le risorse
+            If rpt IsNot Nothing Then
+                rpt.Close()
+                rpt.Dispose()
+            End If
         End Try
 
     End Function
