@@ -80,11 +80,9 @@ Public Class Form1
     Private Function AggiornaRpt(ByVal strFile As String, ByVal strOdbc As String, ByVal strUser As String, ByVal strPwd As String) As Boolean
         Dim bSalvato As Boolean = False
         Dim rpt As ReportDocument = Nothing
-        Dim strConn As String
 
         Try
             rpt = New ReportDocument
-            strConn = ""
             rpt.Load(strFile)
 
             ' Crea la connessione
